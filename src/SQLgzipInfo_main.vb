@@ -1,14 +1,6 @@
 Public Class SQLgzipInfo_main
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' The DLL fills the ByRef string with the header text, and backupType is set to "L" for a log
-    ''' backup.
-    ''' </summary>
-    Private Declare Function ExtractBakInfo Lib "SQLgzipInfo.dll" (ByVal FileName As String, ByRef szString As String, ByRef backupType As Char) As Long
-    Private Declare Function ExtractInfoOnly Lib "SQLgzipInfo.dll" (ByVal FileName As String, ByRef szString As String) As Long
-    Private Declare Function ExtractLogTransactions Lib "SQLgzipInfo.dll" (ByVal FileName As String, ByRef szString As String) As Long
-
     Private Sub SQLgzipInfo_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         ' Returns the Command-line arguments
         Dim szText As String
