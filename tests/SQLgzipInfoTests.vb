@@ -60,28 +60,21 @@ Public Class SQLgzipInfoTests
     End Sub
 
     <Fact>
-    Public Sub GzipHeaderIsTheBackupInside()
-        Dim name As String = FullBackup().Save("x.bak.gz")
-        Dim bytes() As Byte = File.ReadAllBytes(name)
-        Using output As New FileStream(name, FileMode.Create), zipped As New GZipStream(output, CompressionMode.Compress)
+    Public Sub CompressedHeaderIsTheBackupInside()
+        Dim bytes() As Byte = FullBackup().Data.ToArray()
+        Dim gz As String = FullBackup().Save("x.bak.gz"), zip As String = FullBackup().Save("x.zip")
+        Using output As New FileStream(gz, FileMode.Create), zipped As New GZipStream(output, CompressionMode.Compress)
             zipped.Write(bytes, 0, bytes.Length)
         End Using
-        Dim text As String = "MyText"
-        Assert.Equal(0, ExtractInfoOnly(name, text))
-        Assert.Equal(FullText, text)
-    End Sub
-
-    <Fact>
-    Public Sub ZipHeaderIsTheBackupInsideItsFirstEntry()
-        Dim name As String = FullBackup().Save("x.zip")
-        Dim bytes() As Byte = File.ReadAllBytes(name)
-        Using output As New FileStream(name, FileMode.Create), archive As New ZipArchive(output, ZipArchiveMode.Create),
+        Using output As New FileStream(zip, FileMode.Create), archive As New ZipArchive(output, ZipArchiveMode.Create),
                 entry As Stream = archive.CreateEntry("x.bak").Open()
             entry.Write(bytes, 0, bytes.Length)
         End Using
-        Dim text As String = "MyText"
-        Assert.Equal(0, ExtractInfoOnly(name, text))
-        Assert.Equal(FullText, text)
+        For Each name As String In {gz, zip}
+            Dim text As String = "MyText"
+            Assert.Equal(0, ExtractInfoOnly(name, text))
+            Assert.Equal(FullText, text)
+        Next
     End Sub
 
     <Fact>
