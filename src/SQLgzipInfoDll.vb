@@ -16,8 +16,7 @@ Module SQLgzipInfoDll
                 Return HeaderInfo(ReadStart(input), FileName, szString, backupType)
             End Using
         Catch ex As Exception
-            szString = "Cannot read " & FileName & ": " & ex.Message
-            Return 1
+            Return CannotRead(FileName, ex, szString)
         End Try
     End Function
 
@@ -38,8 +37,7 @@ Module SQLgzipInfoDll
                 End Using
             End Using
         Catch ex As Exception
-            szString = "Cannot read " & FileName & ": " & ex.Message
-            Return 1
+            Return CannotRead(FileName, ex, szString)
         End Try
     End Function
 
@@ -95,9 +93,14 @@ Module SQLgzipInfoDll
                 Return 0
             End Using
         Catch ex As Exception
-            szString = "Cannot read " & FileName & ": " & ex.Message
-            Return 1
+            Return CannotRead(FileName, ex, szString)
         End Try
+    End Function
+
+    ' The one line for a file that can't be opened or read.
+    Private Function CannotRead(ByVal FileName As String, ByVal ex As Exception, ByRef szString As String) As Long
+        szString = "Cannot read " & FileName & ": " & ex.Message
+        Return 1
     End Function
 
     Private Function HeaderInfo(ByVal buf() As Byte, ByVal FileName As String, ByRef szString As String, ByRef backupType As Char) As Long
