@@ -32,7 +32,7 @@ Public Class SQLgzipInfo_main
     ''' <summary>
     ''' End stops the whole process at once. OK is also the CancelButton, so Esc does the same.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
+    Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
         End
     End Sub
 
