@@ -8,7 +8,7 @@ Public Class SQLgzipInfo_main
         szText = "MyText"
         ' Command() returns everything after the program name, so the whole argument line is taken
         ' as one file name; quotes are stripped so paths with spaces still match.
-        FileName.Text = Command().ToString()
+        FileName.Text = Command()
         FileName.Text = FileName.Text.Replace("""", "")
         ' Needs at least one character before the shortest extension: "a.gz" has length 4.
         If FileName.Text.Length > 3 Then
