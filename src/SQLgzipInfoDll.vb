@@ -7,7 +7,7 @@ Module SQLgzipInfoDll
     Private Const HeaderBytes As Integer = 1048576
 
     ''' <summary>
-    ''' The DLL fills the ByRef string with the header text, and backupType is set to "L" for a log
+    ''' Fills the ByRef string with the header text, and backupType is set to "L" for a log
     ''' backup.
     ''' </summary>
     Public Function ExtractBakInfo(ByVal FileName As String, ByRef szString As String, ByRef backupType As Char) As Long
@@ -132,7 +132,7 @@ Module SQLgzipInfoDll
             lines.Add("Machine name: " & MtfString(buf, volb, 64))
             lines.Add("Volume name: " & MtfString(buf, volb, 60))
         End If
-        szString = String.Join(Chr(13) & Chr(10), lines)
+        szString = String.Join(vbCrLf, lines)
         Return 0
     End Function
 

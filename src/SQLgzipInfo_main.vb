@@ -56,7 +56,7 @@ Public Class SQLgzipInfo_main
                 ExtractInfoOnly(FileName.Text, szText)
             Else
                 InfoTextBox.Clear()
-                InfoTextBox.AppendText("Wrong file name!" & Chr(13) & Chr(10))
+                InfoTextBox.AppendText("Wrong file name!" & vbCrLf)
                 AppendHelp()
                 Exit Sub
             End If
@@ -69,7 +69,7 @@ Public Class SQLgzipInfo_main
     End Sub
 
     Private Sub AppendHelp()
-        InfoTextBox.AppendText("Usage: SQLgzipInfo <file name>" & Chr(13) & Chr(10) & "File has to have extension .bak, .zip, .gz" & Chr(13) & Chr(10) & "or Click on 'Backup File' box to Open backup file")
+        InfoTextBox.AppendText("Usage: SQLgzipInfo <file name>" & vbCrLf & "File has to have extension .bak, .zip, .gz" & vbCrLf & "or Click on 'Backup File' box to Open backup file")
     End Sub
 
     Private Sub ViewLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewLog.Click
@@ -79,7 +79,7 @@ Public Class SQLgzipInfo_main
             ExtractLogTransactions(FileName.Text, szText)
         Else
             InfoTextBox.Clear()
-            InfoTextBox.AppendText("Wrong file name!" & Chr(13) & Chr(10))
+            InfoTextBox.AppendText("Wrong file name!" & vbCrLf)
             AppendHelp()
             Exit Sub
         End If

@@ -1,5 +1,4 @@
 Public Class SQLgzipInfoTests
-    Private Shared ReadOnly NewLine As String = Chr(13) & Chr(10)
 
     ' A full backup with Unicode strings, its SSET right after the TAPE.
     Private Shared Function FullBackup() As Mtf
@@ -16,7 +15,7 @@ Public Class SQLgzipInfoTests
         Return backup
     End Function
 
-    Private Shared ReadOnly FullText As String = String.Join(NewLine, {"Media name: Média 1", "Software name: Microsoft SQL Server",
+    Private Shared ReadOnly FullText As String = String.Join(vbCrLf, {"Media name: Média 1", "Software name: Microsoft SQL Server",
         "Backup set name: Sales-Full", "Description: Nightly backup", "Backup type: Full",
         "Backup date: 2010-05-03 08:15:00", "User name: DOMAIN\sa", "Machine name: SRV01", "Volume name: Sales"})
 
@@ -53,7 +52,7 @@ Public Class SQLgzipInfoTests
     Public Sub LogBackupHeaderWithAnsiStringsAndLaterSset()
         Dim text As String = "MyText", backupType As Char = " "c
         Assert.Equal(0, ExtractBakInfo(LogBackup().Save("log.trn"), text, backupType))
-        Assert.Equal(String.Join(NewLine, {"Media name: LogMedia", "Software name: Microsoft SQL Server",
+        Assert.Equal(String.Join(vbCrLf, {"Media name: LogMedia", "Software name: Microsoft SQL Server",
             "Backup set name: Sales-Log", "Description: ", "Backup type: Log", "Backup date: ", "User name: ",
             "Machine name: SRV02", "Volume name: "}), text)
         Assert.Equal("L"c, backupType)
@@ -87,7 +86,7 @@ Public Class SQLgzipInfoTests
         For Each name As String In {notBackup, noSet, missing}
             Assert.NotEqual(0, ExtractBakInfo(name, text, backupType))
             Assert.Contains(name, text)
-            Assert.DoesNotContain(NewLine, text)
+            Assert.DoesNotContain(vbCrLf, text)
             Assert.NotEqual(0, ExtractLogTransactions(name, text))
             Assert.Contains(name, text)
         Next
