@@ -60,8 +60,8 @@ Public Class SQLgzipInfoTests
 
     <Fact>
     Public Sub CompressedHeaderIsTheBackupInside()
-        Dim bytes() As Byte = FullBackup().Data.ToArray()
-        Dim gz As String = FullBackup().Save("x.bak.gz"), zip As String = FullBackup().Save("x.zip")
+        Dim backup As Mtf = FullBackup(), bytes() As Byte = backup.Data.ToArray()
+        Dim gz As String = backup.Save("x.bak.gz"), zip As String = backup.Save("x.zip")
         Using output As New FileStream(gz, FileMode.Create), zipped As New GZipStream(output, CompressionMode.Compress)
             zipped.Write(bytes, 0, bytes.Length)
         End Using
